@@ -1,0 +1,9 @@
+<%@ Page AutoEventWireup="false" %>
+<%@ Register Src="controlDocuInsumo.ascx" TagName="controlDocuInsumo" TagPrefix="samm" %>
+<html>
+<body>
+    <form id="frm" runat="server">
+        <samm:controlDocuInsumo ID="ctl" runat="server" />
+    </form>
+</body>
+</html>

@@ -1,0 +1,7 @@
+Namespace Global.controles
+
+    Public Class BotonImagen
+        Inherits System.Web.UI.WebControls.ImageButton
+    End Class
+
+End Namespace

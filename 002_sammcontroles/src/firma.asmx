@@ -1,0 +1,1 @@
+<%@ WebService Class="samm_controles.firma" %>
