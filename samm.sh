@@ -13,7 +13,7 @@ iniciar() {
     fastcgi-mono-server4 /applications=/:"$PWD" /socket=tcp:127.0.0.1:9085 > run/fastcgi.log 2>&1 &
     echo $! > run/fastcgi.pid
     nginx -p "$PWD/" -c "$PWD/nginx.conf" > /dev/null 2>&1 &
-    for i in $(seq 60); do curl -sf -o /dev/null http://127.0.0.1:8085/imagenes/boton.gif && break; sleep 1; done
+    for i in $(seq 60); do curl -sf -o /dev/null http://127.0.0.1:8085/imagenes/boton.png && break; sleep 1; done
     echo "http://127.0.0.1:8085/stubs/ingreso.aspx?usuario=1&empresa=1&volver=/001_sammcomponentes/src/cargarItemDocumento.aspx?d=1"
 }
 

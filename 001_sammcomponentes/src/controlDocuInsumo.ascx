@@ -9,7 +9,7 @@
         <td><asp:TextBox ID="txt_hoja" runat="server" />
             <asp:RequiredFieldValidator ID="rfv_hoja_1" runat="server" ControlToValidate="txt_hoja" ValidationGroup="cargar" Text="*" />
             <asp:RequiredFieldValidator ID="rfv_hoja_2" runat="server" ControlToValidate="txt_hoja" ValidationGroup="actualizar" Text="*" />
-            <samm:BotonImagen ID="imbAceptar" runat="server" ImageUrl="~/imagenes/boton.gif" AlternateText="Cargar" ValidationGroup="cargar" />
+            <samm:BotonImagen ID="imbAceptar" runat="server" ImageUrl="~/imagenes/boton.png" AlternateText="Cargar" ToolTip="Cargar" ValidationGroup="cargar" />
             <asp:LinkButton ID="lnk_plantilla" runat="server" CausesValidation="false" /></td>
     </tr>
     <tr>
@@ -58,7 +58,7 @@
             <asp:RequiredFieldValidator ID="rfv_total" runat="server" ControlToValidate="drp_total" ValidationGroup="actualizar" Text="*" /></td>
     </tr>
     <tr>
-        <td colspan="2"><samm:BotonImagen ID="bti_actualizar" runat="server" ImageUrl="~/imagenes/boton.gif" AlternateText="Actualizar" ValidationGroup="actualizar" /></td>
+        <td colspan="2"><samm:BotonImagen ID="bti_actualizar" runat="server" ImageUrl="~/imagenes/boton.png" AlternateText="Actualizar" ToolTip="Actualizar" ValidationGroup="actualizar" /></td>
     </tr>
     <tr>
         <td colspan="2"><asp:TextBox ID="txtLog" runat="server" TextMode="MultiLine" Rows="6" Columns="60" /><br />
