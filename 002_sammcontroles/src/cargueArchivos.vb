@@ -48,9 +48,8 @@ Public Class cargueArchivos
                 t_obj_fila = t_obj_hoja.GetRow(t_int_fila)
                 t_drw_fila = t_dtt_hoja.NewRow
                 For t_int_columna As Integer = 0 To t_dtt_hoja.Columns.Count - 1
-                    If t_obj_fila IsNot Nothing AndAlso Convert.ToString(t_obj_fila.GetCell(t_int_columna)) <> "" Then
-                        t_drw_fila(t_int_columna) = Convert.ToString(t_obj_fila.GetCell(t_int_columna))
-                    End If
+                    Dim t_str_valor As String = If(t_obj_fila Is Nothing, "", Convert.ToString(t_obj_fila.GetCell(t_int_columna)))
+                    If t_str_valor <> "" Then t_drw_fila(t_int_columna) = t_str_valor
                 Next
                 t_dtt_hoja.Rows.Add(t_drw_fila)
             Next
