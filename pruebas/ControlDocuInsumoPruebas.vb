@@ -78,11 +78,15 @@ Public Class ControlDocuInsumoPruebas
     End Sub
 
     Private Shared Function Importar(ByVal p_obj_pagina As Navegador, ByVal p_str_columnas As String(), ByVal ParamArray p_obj_filas As Object()()) As String
+        Return Importar(p_obj_pagina, p_str_columnas, "", p_obj_filas)
+    End Function
+
+    Private Shared Function Importar(ByVal p_obj_pagina As Navegador, ByVal p_str_columnas As String(), ByVal p_str_sinElegir As String, ByVal p_obj_filas As Object()()) As String
         p_obj_pagina.Enviar({"ctl$txt_hoja", "items", "ctl$imbAceptar.x", "1", "ctl$imbAceptar.y", "1"}, Hoja("items", {CType(p_str_columnas, Object())}.Concat(p_obj_filas).ToArray()))
         Dim t_str_campos As New List(Of String) From {"ctl$txt_hoja", "items", "ctl$bti_actualizar.x", "1", "ctl$bti_actualizar.y", "1"}
         For Each t_str_lista In Listas
             Dim t_int_columna As Integer = Array.IndexOf(p_str_columnas, If(t_str_lista = "drp_documento", "Documento", Titulos(Array.IndexOf(Listas, t_str_lista) - 1)))
-            If t_int_columna >= 0 Then t_str_campos.AddRange({"ctl$" & t_str_lista, CStr(t_int_columna)})
+            If t_int_columna >= 0 AndAlso t_str_lista <> p_str_sinElegir Then t_str_campos.AddRange({"ctl$" & t_str_lista, CStr(t_int_columna)})
         Next
         p_obj_pagina.Enviar(t_str_campos.ToArray())
         Return p_obj_pagina.Texto("txtLog")
@@ -106,14 +110,21 @@ Public Class ControlDocuInsumoPruebas
             New Double() {1, 1, 10, 1000, 5, 10000, 19, 9500},
             New Double() {1, 2, 4, 800, 12.5, 3200, 0, 2800},
             New Double() {1, 3, 2, 300, 0, 600, 0, 600}}
+        Dim t_fun_valores = Function(r As DataRow) {"id_documento", "id_catalogo", "cantidadPlaneado", "valorUnitarioPlaneado", "porcdto", "subtotalPlaneado", "porciva", "totalPlaneado"}.Select(Function(c) CDbl(r(c)))
         For t_int_fila As Integer = 0 To 2
-            Dim t_drw_item = t_dtt_items.Rows(t_int_fila)
-            Assert.Equal(t_dbl_esperados(t_int_fila), {"id_documento", "id_catalogo", "cantidadPlaneado", "valorUnitarioPlaneado", "porcdto", "subtotalPlaneado", "porciva", "totalPlaneado"}.Select(Function(c) CDbl(t_drw_item(c))))
+            Assert.Equal(t_dbl_esperados(t_int_fila), t_fun_valores(t_dtt_items.Rows(t_int_fila)))
         Next
 
         Dim t_str_url = System.Text.RegularExpressions.Regex.Match(t_obj_pagina.Html, "id=""ctl_hprLog"" href=""([^""]*)""").Groups(1).Value
         Dim t_str_archivo = t_obj_pagina.Cliente.GetStringAsync(New Uri(New Uri(Navegador.Sitio & "001_sammcomponentes/src/"), t_str_url)).Result
         Assert.StartsWith("3 registro(s) insertados" & vbNewLine & "2 registro(s) no encontrados", t_str_archivo)
+
+        ' Las columnas opcionales sin elegir toman los mismos valores por defecto que sus celdas vacías;
+        ' sin columna de catálogo elegida ninguna fila se guarda.
+        Assert.Equal("La actualización se realizó satisfactoriamente.", Importar(t_obj_pagina, {"catalogo", "descripcion", "cantidad"}, New Object() {"C-002", "sin opcionales", 4.0}))
+        Assert.Equal(t_dbl_esperados(1), t_fun_valores(Items("itemDocumento = 'sin opcionales'").Rows(0)))
+        Assert.Equal("La actualización se realizó satisfactoriamente.", Importar(t_obj_pagina, Titulos, "drp_catalogo", {New Object() {"INV-001", "sin catalogo", 1.0}}))
+        Assert.Equal(0, Items("itemDocumento = 'sin catalogo'").Rows.Count)
     End Sub
 
     <Fact>
@@ -121,9 +132,10 @@ Public Class ControlDocuInsumoPruebas
         Dim t_obj_pagina As New Navegador(1, "")
         Dim t_str_log = Importar(t_obj_pagina, {"Documento"}.Concat(Titulos).ToArray(),
             New Object() {"PED-N-200", "INV-003", "sin d guion", 1.0, 300.0, 0.0},
-            New Object() {"FAC-100", "INV-003", "sin d simple", 1.0, 300.0, 0.0})
+            New Object() {"FAC-100", "INV-003", "sin d simple", 1.0, 300.0, 0.0},
+            New Object() {"FAC-10", "INV-003", "sin d numero contenido en otro", 1.0, 300.0, 0.0})
         Assert.Equal(9, ListasLlenas(t_obj_pagina))
         Assert.Equal("La actualización se realizó satisfactoriamente.", t_str_log)
-        Assert.Equal({2L, 1L}, Items("itemDocumento LIKE 'sin d %'").Rows.Cast(Of DataRow).Select(Function(r) CLng(r("id_documento"))))
+        Assert.Equal({2L, 1L, 3L}, Items("itemDocumento LIKE 'sin d %'").Rows.Cast(Of DataRow).Select(Function(r) CLng(r("id_documento"))))
     End Sub
 End Class

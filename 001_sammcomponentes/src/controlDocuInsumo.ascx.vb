@@ -153,7 +153,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
                         m_str_mensaje_1 = ""
                         m_srt_msg = ""
                         If m_drw_nuevo("id_catalogo") = 0 Then
-                            m_str_mensaje_1 &= "no existe el catalogo:" & m_drw_nuevo("catalogo") & vbNewLine
+                            m_srt_idCatalogo_noEncontrado &= "no existe el catalogo:" & m_drw_nuevo("catalogo") & vbNewLine
                             m_int_noEncontrado += 1
                         Else
                             If m_int_idDocumento = 0 Then
@@ -176,7 +176,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
                         m_str_mensaje_1 = ""
                         m_srt_msg = ""
                         If m_drw_nuevo("id_catalogo") = 0 Then
-                            m_str_mensaje_1 &= "no existe el catalogo:" & m_drw_nuevo("catalogo") & vbNewLine
+                            m_srt_idCatalogo_noEncontrado &= "no existe el catalogo:" & m_drw_nuevo("catalogo") & vbNewLine
                             m_int_noEncontrado += 1
                         Else
                             If m_int_idDocumento = 0 Then
@@ -264,6 +264,9 @@ Partial Class controles_doc_inc_cargarItemDocumento
 
         If m_dtt_archivo.Columns.Contains(m_str_campoCodigo) Then
             m_dtt_archivo.Columns.Add("id_catalogo")
+        Else
+            m_dtt_archivo.Columns.Add("id_catalogo", GetType(Integer), "0")
+            Exit Sub
         End If
         For Each m_drw_nuevo In m_dtt_archivo.Rows
             Dim m_str_codigo As String = Convert.ToString(m_drw_nuevo(m_str_campoCodigo)).Replace("'", "''")
@@ -314,7 +317,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
                 m_srt_msk &= Resources.res_mensajes.errorGuardar
             End If
 
-            If Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_valor))) Then
+            If f_int_valorSeleccionadoDRP(drp_valor) >= 0 AndAlso Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_valor))) Then
                 m_str_cadena = p_dtr_fila(f_int_valorSeleccionadoDRP(drp_valor))
                 If IsNumeric(m_str_cadena) Then
                     .a_dbl_valorUnitarioPlaneado = m_str_cadena
@@ -330,7 +333,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
             End If
 
 
-            If Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_descuento))) Then
+            If f_int_valorSeleccionadoDRP(drp_descuento) >= 0 AndAlso Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_descuento))) Then
                 m_str_cadena = p_dtr_fila(f_int_valorSeleccionadoDRP(drp_descuento))
                 If IsNumeric(m_str_cadena) Then
                     .a_dbl_porcdto = m_str_cadena
@@ -348,7 +351,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
                 End If
             End If
 
-            If Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_subtotal))) Then
+            If f_int_valorSeleccionadoDRP(drp_subtotal) >= 0 AndAlso Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_subtotal))) Then
                 m_str_cadena = p_dtr_fila(f_int_valorSeleccionadoDRP(drp_subtotal))
                 If IsNumeric(m_str_cadena) Then
                     .a_dbl_subtotalPlaneado = m_str_cadena
@@ -365,7 +368,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
             End If
 
 
-            If Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_iva))) Then
+            If f_int_valorSeleccionadoDRP(drp_iva) >= 0 AndAlso Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_iva))) Then
                 m_str_cadena = p_dtr_fila(f_int_valorSeleccionadoDRP(drp_iva))
                 If IsNumeric(m_str_cadena) Then
                     .a_dbl_porciva = m_str_cadena
@@ -376,7 +379,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
                 .a_dbl_porciva = 0
             End If
 
-            If Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_total))) Then
+            If f_int_valorSeleccionadoDRP(drp_total) >= 0 AndAlso Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_total))) Then
                 m_str_cadena = p_dtr_fila(f_int_valorSeleccionadoDRP(drp_total))
                 If IsNumeric(m_str_cadena) Then
                     .a_dbl_totalPlaneado = m_str_cadena
@@ -409,7 +412,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
                     m_str_prefijo = m_arr_documento(0)
                 End If
 
-                Dim m_dtt_documento As DataTable = doc_documento.f_dttdoc_documentos(" prefijo like '%" & m_str_prefijo.Replace(" ", "").Replace("'", "''") & "%' and documento_numero like '%" & m_str_numDocumento.Split("-")(m_str_numDocumento.Split("-").Length - 1).Replace(" ", "").Replace("'", "''") & "%' or documento_codigo = '" & m_str_numDocumento.Replace("'", "''") & "'", "", "", "")
+                Dim m_dtt_documento As DataTable = doc_documento.f_dttdoc_documentos(" prefijo = '" & m_str_prefijo.Replace(" ", "").Replace("'", "''") & "' and documento_numero = '" & m_str_numDocumento.Split("-")(m_str_numDocumento.Split("-").Length - 1).Replace(" ", "").Replace("'", "''") & "' or documento_codigo = '" & m_str_numDocumento.Replace("'", "''") & "'", "", "", "")
                 If m_dtt_documento.Rows.Count > 0 Then
                     .a_int_id_documento = m_dtt_documento.Rows(0)("id")
                 Else
@@ -420,7 +423,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
             End If
 
             If m_srt_msk = "" Then
-                Documento.f_str_guardarItemDocumento(m_obj_SRI, True, f_str_licencia(True), f_str_empresaActual, f_int_usuarioActual, True, 0, "")
+                m_srt_msk = Documento.f_str_guardarItemDocumento(m_obj_SRI, True, f_str_licencia(True), f_str_empresaActual, f_int_usuarioActual, True, 0, "")
             End If
         End With
         Return m_srt_msk

@@ -16,10 +16,12 @@ Public Class firma
     Dim t_obj_firmas As IFirmas
 
 
-    <WebMethod()> _
+    <WebMethod(EnableSession:=True)> _
     Public Function f_str_firmarObjeto(ByVal p_by_adjuntos As Byte(), ByVal p_str_tabla As String, ByVal p_int_idObjeto As Integer, ByVal p_int_usuario As String) As String
 
         Dim t_str_resultado As String = ""
+
+        If Session("id_usuario") Is Nothing OrElse Session("id_usuario") <> CInt(p_int_usuario) Then Throw New UnauthorizedAccessException()
 
         t_obj_firmas = FabricaFirmas.f_obj_obtenerFirma("01", CInt(p_int_usuario))
 
