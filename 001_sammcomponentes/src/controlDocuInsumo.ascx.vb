@@ -29,12 +29,12 @@ Partial Class controles_doc_inc_cargarItemDocumento
             ViewState("m_int_idDocumento") = value
         End Set
     End Property
-    Private Property m_int_nombreDocumento() As Integer
+    Private Property m_int_columnaDocumento() As Integer
         Get
-            Return ViewState("m_int_nombreDocumento")
+            Return ViewState("m_int_columnaDocumento")
         End Get
         Set(ByVal value As Integer)
-            ViewState("m_int_nombreDocumento") = value
+            ViewState("m_int_columnaDocumento") = value
         End Set
     End Property
 
@@ -134,13 +134,13 @@ Partial Class controles_doc_inc_cargarItemDocumento
     Public Sub s_cargarInformacion(ByVal p_str_eid As String)
         Dim m_str_log As String = ""
         Dim m_str_mensaje_1 As String = ""
-        Dim m_int_duplicado As Integer = 0
+        Dim m_int_insertado As Integer = 0
         Dim m_int_noEncontrado As Integer = 0
         Dim m_int_encontrado As Integer = 0
         Dim m_int_contador As Integer = 1
         Dim m_drw_nuevo As DataRow
-        Dim m_srt_msg As String = ""
-        Dim m_srt_idCatalogo_noEncontrado As String = ""
+        Dim m_str_mensaje As String = ""
+        Dim m_str_idCatalogo_noEncontrado As String = ""
         Dim m_int_id_registro As Integer = 0
         txtLog.Text = ""
         txtLog.Text &= f_str_cargarHoja("*", txt_hoja.Text)
@@ -151,17 +151,17 @@ Partial Class controles_doc_inc_cargarItemDocumento
                     Call s_obtenerDetalleIdDocumento()
                     For Each m_drw_nuevo In m_dtt_archivo.Rows
                         m_str_mensaje_1 = ""
-                        m_srt_msg = ""
+                        m_str_mensaje = ""
                         If m_drw_nuevo("id_catalogo") = 0 Then
-                            m_srt_idCatalogo_noEncontrado &= "no existe el catalogo:" & m_drw_nuevo("catalogo") & vbNewLine
+                            m_str_idCatalogo_noEncontrado &= "no existe el catalogo:" & m_drw_nuevo("catalogo") & vbNewLine
                             m_int_noEncontrado += 1
                         Else
                             If m_int_idDocumento = 0 Then
-                                m_int_nombreDocumento = drp_documento.SelectedValue
+                                m_int_columnaDocumento = drp_documento.SelectedValue
                             End If
-                            m_srt_msg = f_str_registrarItemDocumento(m_drw_nuevo)
-                            If m_srt_msg = "" Then
-                                m_int_duplicado += 1
+                            m_str_mensaje = f_str_registrarItemDocumento(m_drw_nuevo)
+                            If m_str_mensaje = "" Then
+                                m_int_insertado += 1
                             Else
                                 m_int_noEncontrado += 1
                             End If
@@ -174,17 +174,17 @@ Partial Class controles_doc_inc_cargarItemDocumento
                     Call s_obtenerDetalleIdDocumento()
                     For Each m_drw_nuevo In m_dtt_archivo.Rows
                         m_str_mensaje_1 = ""
-                        m_srt_msg = ""
+                        m_str_mensaje = ""
                         If m_drw_nuevo("id_catalogo") = 0 Then
-                            m_srt_idCatalogo_noEncontrado &= "no existe el catalogo:" & m_drw_nuevo("catalogo") & vbNewLine
+                            m_str_idCatalogo_noEncontrado &= "no existe el catalogo:" & m_drw_nuevo("catalogo") & vbNewLine
                             m_int_noEncontrado += 1
                         Else
                             If m_int_idDocumento = 0 Then
-                                m_int_nombreDocumento = drp_documento.SelectedValue
+                                m_int_columnaDocumento = drp_documento.SelectedValue
                             End If
-                            m_srt_msg = f_str_registrarItemDocumento(m_drw_nuevo)
-                            If m_srt_msg = "" Then
-                                m_int_duplicado += 1
+                            m_str_mensaje = f_str_registrarItemDocumento(m_drw_nuevo)
+                            If m_str_mensaje = "" Then
+                                m_int_insertado += 1
                             Else
                                 m_int_noEncontrado += 1
                             End If
@@ -192,8 +192,8 @@ Partial Class controles_doc_inc_cargarItemDocumento
                     Next
                 End If
             End If
-            m_str_mensaje_1 = m_int_duplicado & " registro(s) insertados" & vbNewLine
-            m_str_mensaje_1 &= m_int_noEncontrado & " registro(s) no encontrados" & vbNewLine & "CODIGOS NO ENCONTRADOS" & vbNewLine & m_srt_idCatalogo_noEncontrado
+            m_str_mensaje_1 = m_int_insertado & " registro(s) insertados" & vbNewLine
+            m_str_mensaje_1 &= m_int_noEncontrado & " registro(s) no encontrados" & vbNewLine & "CODIGOS NO ENCONTRADOS" & vbNewLine & m_str_idCatalogo_noEncontrado
             m_str_log = m_str_mensaje_1 & m_str_log
             txtLog.Text &= f_str_guardarArchivoPlano(Server.MapPath("../../plantillas/temp") & "/log" & Right(m_str_tabla, m_str_tabla.Length - 4) & "_" & f_int_usuarioActual() & ".txt", m_str_log)
             hprLog.Text = f_str_textoDesdeArchivoRecurso("res_controles", "verLog")
@@ -287,9 +287,9 @@ Partial Class controles_doc_inc_cargarItemDocumento
         Return m_dtt_consultar
     End Function
     Private Function f_str_registrarItemDocumento(ByVal p_dtr_fila As DataRow) As String
-        Dim m_srt_msk As String = ""
-        Dim m_obj_SRI As doc_itemDocumento = New doc_itemDocumento(f_int_usuarioActual)
-        With m_obj_SRI
+        Dim m_str_mensaje As String = ""
+        Dim m_obj_itemDocumento As doc_itemDocumento = New doc_itemDocumento(f_int_usuarioActual)
+        With m_obj_itemDocumento
             .a_int_id_catalogo = p_dtr_fila("id_catalogo")
             .a_str_itemDocumento = p_dtr_fila(f_int_valorSeleccionadoDRP(drp_descripcion))
 
@@ -306,7 +306,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
             If Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_cantidad))) Then
                 m_str_cadena = p_dtr_fila(f_int_valorSeleccionadoDRP(drp_cantidad))
             Else
-                m_srt_msk &= Resources.res_mensajes.errorGuardar
+                m_str_mensaje &= Resources.res_mensajes.errorGuardar
             End If
 
             m_obj_catalogo = New cat_catalogo(p_dtr_fila("id_catalogo"), f_int_usuarioActual)
@@ -314,7 +314,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
             If (IsNumeric(m_str_cadena)) Then
                 .a_dbl_cantidadPlaneado = m_str_cadena
             Else
-                m_srt_msk &= Resources.res_mensajes.errorGuardar
+                m_str_mensaje &= Resources.res_mensajes.errorGuardar
             End If
 
             If f_int_valorSeleccionadoDRP(drp_valor) >= 0 AndAlso Not IsDBNull(p_dtr_fila(f_int_valorSeleccionadoDRP(drp_valor))) Then
@@ -322,13 +322,13 @@ Partial Class controles_doc_inc_cargarItemDocumento
                 If IsNumeric(m_str_cadena) Then
                     .a_dbl_valorUnitarioPlaneado = m_str_cadena
                 Else
-                    m_srt_msk &= Resources.res_mensajes.errorGuardar
+                    m_str_mensaje &= Resources.res_mensajes.errorGuardar
                 End If
             Else
                 If m_obj_catalogo.a_dbl_precioVenta <> 0 Then
                     .a_dbl_valorUnitarioPlaneado = m_obj_catalogo.a_dbl_precioVenta
                 Else
-                    m_srt_msk &= Resources.res_mensajes.errorGuardar
+                    m_str_mensaje &= Resources.res_mensajes.errorGuardar
                 End If
             End If
 
@@ -338,7 +338,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
                 If IsNumeric(m_str_cadena) Then
                     .a_dbl_porcdto = m_str_cadena
                 Else
-                    m_srt_msk &= Resources.res_mensajes.errorGuardar
+                    m_str_mensaje &= Resources.res_mensajes.errorGuardar
                 End If
             Else
                 m_obj_usuario = New seg_usuario(f_int_usuarioActual, CInt(f_str_empresaActual))
@@ -347,7 +347,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
                     .a_dbl_porcdto = m_dtt_comision.Rows(0)("descuentoMaximo")
 
                 Else
-                    m_srt_msk &= Resources.res_mensajes.errorGuardar
+                    m_str_mensaje &= Resources.res_mensajes.errorGuardar
                 End If
             End If
 
@@ -356,14 +356,14 @@ Partial Class controles_doc_inc_cargarItemDocumento
                 If IsNumeric(m_str_cadena) Then
                     .a_dbl_subtotalPlaneado = m_str_cadena
                 Else
-                    m_srt_msk &= Resources.res_mensajes.errorGuardar
+                    m_str_mensaje &= Resources.res_mensajes.errorGuardar
                 End If
             Else
                 m_dbl_subtotal = .a_dbl_valorUnitarioPlaneado * .a_dbl_cantidadPlaneado
                 If m_dbl_subtotal > 0 Then
                     .a_dbl_subtotalPlaneado = m_dbl_subtotal
                 Else
-                    m_srt_msk &= Resources.res_mensajes.errorGuardar
+                    m_str_mensaje &= Resources.res_mensajes.errorGuardar
                 End If
             End If
 
@@ -373,7 +373,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
                 If IsNumeric(m_str_cadena) Then
                     .a_dbl_porciva = m_str_cadena
                 Else
-                    m_srt_msk &= Resources.res_mensajes.errorGuardar
+                    m_str_mensaje &= Resources.res_mensajes.errorGuardar
                 End If
             Else
                 .a_dbl_porciva = 0
@@ -384,7 +384,7 @@ Partial Class controles_doc_inc_cargarItemDocumento
                 If IsNumeric(m_str_cadena) Then
                     .a_dbl_totalPlaneado = m_str_cadena
                 Else
-                    m_srt_msk &= Resources.res_mensajes.errorGuardar
+                    m_str_mensaje &= Resources.res_mensajes.errorGuardar
                 End If
             Else
                 m_dbl_valorDcto = .a_dbl_subtotalPlaneado * .a_dbl_porcdto / 100
@@ -392,13 +392,13 @@ Partial Class controles_doc_inc_cargarItemDocumento
                 If m_dbl_valorNeto > 0 Then
                     .a_dbl_totalPlaneado = m_dbl_valorNeto
                 Else
-                    m_srt_msk &= Resources.res_mensajes.errorGuardar
+                    m_str_mensaje &= Resources.res_mensajes.errorGuardar
                 End If
             End If
 
 
             If m_int_idDocumento = 0 Then
-                Dim m_str_numDocumento As String = p_dtr_fila.ItemArray(m_int_nombreDocumento)
+                Dim m_str_numDocumento As String = p_dtr_fila.ItemArray(m_int_columnaDocumento)
                 Dim m_str_prefijo As String = ""
                 Dim m_arr_documento As String()
                 m_arr_documento = m_str_numDocumento.Split("-")
@@ -416,16 +416,16 @@ Partial Class controles_doc_inc_cargarItemDocumento
                 If m_dtt_documento.Rows.Count > 0 Then
                     .a_int_id_documento = m_dtt_documento.Rows(0)("id")
                 Else
-                    m_srt_msk &= Resources.res_mensajes.errorGuardar
+                    m_str_mensaje &= Resources.res_mensajes.errorGuardar
                 End If
             Else
                 .a_int_id_documento = m_int_idDocumento
             End If
 
-            If m_srt_msk = "" Then
-                m_srt_msk = Documento.f_str_guardarItemDocumento(m_obj_SRI, True, f_str_licencia(True), f_str_empresaActual, f_int_usuarioActual, True, 0, "")
+            If m_str_mensaje = "" Then
+                m_str_mensaje = Documento.f_str_guardarItemDocumento(m_obj_itemDocumento, True, f_str_licencia(True), f_str_empresaActual, f_int_usuarioActual, True, 0, "")
             End If
         End With
-        Return m_srt_msk
+        Return m_str_mensaje
     End Function
 End Class
