@@ -11,16 +11,6 @@ Imports System.Web.UI.MasterPage
 
 Partial Class controles_doc_inc_cargarItemDocumento
     Inherits cargueArchivos
-    Protected ReadOnly Property Profile() As System.Web.Profile.DefaultProfile
-        Get
-            Return Context.Profile
-        End Get
-    End Property
-    Protected ReadOnly Property ApplicationInstance() As HttpApplication
-        Get
-            Return Context.ApplicationInstance
-        End Get
-    End Property
     Private Property m_int_idDocumento() As Integer
         Get
             Return ViewState("m_int_idDocumento")
@@ -136,12 +126,9 @@ Partial Class controles_doc_inc_cargarItemDocumento
         Dim m_str_mensaje_1 As String = ""
         Dim m_int_insertado As Integer = 0
         Dim m_int_noEncontrado As Integer = 0
-        Dim m_int_encontrado As Integer = 0
-        Dim m_int_contador As Integer = 1
         Dim m_drw_nuevo As DataRow
         Dim m_str_mensaje As String = ""
         Dim m_str_idCatalogo_noEncontrado As String = ""
-        Dim m_int_id_registro As Integer = 0
         txtLog.Text = ""
         txtLog.Text &= f_str_cargarHoja("*", txt_hoja.Text)
         If m_dtt_archivo IsNot Nothing Then
